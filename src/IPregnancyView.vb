@@ -17,6 +17,7 @@ Public Interface IPregnancyView
     Sub BindParticipantHeaderData()
     ReadOnly Property Participants() As ClientList(Of bc.cParticipant)
     ReadOnly Property CurrentPregnancy() As bc.cPregnancy
+    ReadOnly Property CurrentParticipant() As bc.cParticipant
     ''' <summary>
     ''' Overload keyed by participant and pregnancy identifiers, unlike the parameterless
     ''' BindData.

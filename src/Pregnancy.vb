@@ -83,7 +83,7 @@ Partial Public Class Pregnancy
     End Sub
 
 
-    Public Overloads ReadOnly Property CurrentParticipant() As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipant
+    Public Overloads ReadOnly Property CurrentParticipant() As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipant Implements IPregnancyView.CurrentParticipant
         Get
             Return MyBase.CurrentParticipant
         End Get
@@ -92,8 +92,9 @@ Partial Public Class Pregnancy
     Public ReadOnly Property CurrentPregnancy() As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy Implements IPregnancyView.CurrentPregnancy
         Get
             Dim _pregnancy As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy = Nothing
-            ' Returns Nothing when the participant has no pregnancy records.
-            If (Not Me.bsPregnancy Is Nothing AndAlso Not Me.bsPregnancy.Current Is Nothing) Then
+            ' Returns Nothing when the participant has no pregnancy records, or while Mono's
+            ' BindingSource reports a new list before it has a position.
+            If (Not Me.bsPregnancy Is Nothing AndAlso Me.bsPregnancy.Position >= 0 AndAlso Not Me.bsPregnancy.Current Is Nothing) Then
                 _pregnancy = DirectCast(Me.bsPregnancy.Current, TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy)
             End If
 
@@ -105,11 +106,11 @@ Partial Public Class Pregnancy
         _validate = False
         Me.baseNavigatorUserControl.ResetCurrent()
         _bBindData = False
-        ' Both sources are pointed back at their entity types to detach them from the previous
-        ' participant's lists before the parent chain is wired again. bsParticipant, then
-        ' bsPregnancy, then bsInfantBorn.
-        Me.bsInfantBorn.DataSource = GetType(TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy)
-        Me.bsPregnancy.DataSource = GetType(TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipant)
+        ' Both sources are emptied to detach them from the previous participant's lists before
+        ' the parent chain is wired again (Mono takes no DataMember on a Type source).
+        ' bsParticipant, then bsPregnancy, then bsInfantBorn.
+        Me.bsInfantBorn.DataSource = Nothing
+        Me.bsPregnancy.DataSource = Nothing
 
         ' Attach the binding sources together. bsParticipant initialized in basee class, but bsPregnacy need defined in this class
 
@@ -400,6 +401,8 @@ Partial Public Class Pregnancy
     End Sub
 
     Protected Overrides Sub SetSecurity()
+        ' Mono's BindingSource raises this while InitializeComponent sets it up, before the presenter is given.
+        If _presenter Is Nothing Then Exit Sub
         Dim isIntakeStatus As Boolean = False
         Dim _currentPs As cParticipantStatus = Nothing
         If Not Me.CurrentParticipant Is Nothing Then
@@ -597,6 +600,8 @@ Partial Public Class Pregnancy
     End Sub
 
     Private Sub bsParticipant_PositionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles bsParticipant.PositionChanged
+        ' Mono's BindingSource raises this while InitializeComponent sets it up, before the presenter is given.
+        If _presenter Is Nothing Then Exit Sub
         CheckdedchangedCheck(CurrentPregnancy)
         _presenter.CalculateWeeksGestation(CurrentPregnancy)
         RefreshUIGestationValues()
@@ -656,6 +661,8 @@ Partial Public Class Pregnancy
     End Sub
 
     Private Sub bsPregnancy_CurrentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles bsPregnancy.CurrentChanged
+        ' Mono's BindingSource raises this while InitializeComponent sets it up, before the presenter is given.
+        If _presenter Is Nothing Then Exit Sub
 
         If _enableValidate AndAlso Not Me.CurrentPregnancy Is Nothing Then
             ' Weight boxes are rebound only when a move has reset _bCheckChanged. Add and

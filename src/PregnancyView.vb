@@ -83,7 +83,7 @@ Partial Public Class PregnancyView
 
     End Sub
 
-    Public ReadOnly Property CurrentParticipant() As cParticipant
+    Public ReadOnly Property CurrentParticipant() As cParticipant Implements IPregnancyView.CurrentParticipant
         Get
             Return Nothing
         End Get

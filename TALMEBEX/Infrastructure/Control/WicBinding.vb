@@ -1,0 +1,69 @@
+Imports System.ComponentModel
+
+Namespace Infrastructure.Control
+
+    ''' <summary>
+    ''' A Binding that carries nullable values both ways: an empty control gives Nothing in
+    ''' the data source, and Nothing in the data source shows as empty (blank text, unchecked).
+    ''' </summary>
+    Public Class WicBinding
+        Inherits Binding
+
+        Public Sub New(ByVal propertyName As String, ByVal dataSource As Object, ByVal dataMember As String, ByVal formattingEnabled As Boolean)
+            MyBase.New(propertyName, dataSource, dataMember, formattingEnabled)
+            ' Mono's constructor drops formattingEnabled, so it is set again.
+            Me.FormattingEnabled = formattingEnabled
+            WatchList(dataSource)
+        End Sub
+
+        Public Sub New(ByVal propertyName As String, ByVal dataSource As Object, ByVal dataMember As String, ByVal formattingEnabled As Boolean, ByVal updateMode As DataSourceUpdateMode)
+            MyBase.New(propertyName, dataSource, dataMember, formattingEnabled, updateMode)
+            Me.FormattingEnabled = formattingEnabled
+            WatchList(dataSource)
+        End Sub
+
+        ' Mono's CurrencyManager does not refresh controls when the current item changes
+        ' (INotifyPropertyChanged, ResetCurrentItem), so the binding reads it again itself.
+        Private Sub WatchList(ByVal dataSource As Object)
+            Dim list As IBindingList = TryCast(dataSource, IBindingList)
+            If list IsNot Nothing Then AddHandler list.ListChanged, AddressOf DataSource_ListChanged
+        End Sub
+
+        ' Only a change of this binding's field, or of the whole item, is read; a focused
+        ' control is left alone, so what the user is typing is not overwritten.
+        Private Sub DataSource_ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
+            If e.ListChangedType <> ListChangedType.ItemChanged OrElse Not IsBinding OrElse Me.Control.ContainsFocus Then Return
+            If e.NewIndex <> BindingManagerBase.Position Then Return
+            If e.PropertyDescriptor Is Nothing OrElse e.PropertyDescriptor.Name = BindingMemberInfo.BindingField Then ReadValue()
+        End Sub
+
+        ' Nothing from the data source: blank text or unchecked.
+        Protected Overrides Sub OnFormat(ByVal cevent As ConvertEventArgs)
+            MyBase.OnFormat(cevent)
+            If IsNull(cevent.Value) Then
+                If cevent.DesiredType Is GetType(String) Then
+                    cevent.Value = String.Empty
+                ElseIf cevent.DesiredType Is GetType(Boolean) Then
+                    cevent.Value = False
+                End If
+            End If
+        End Sub
+
+        ' An empty control value (Nothing, DBNull, blank text) becomes Nothing for a nullable
+        ' or reference type; text stays text for a String property.
+        Protected Overrides Sub OnParse(ByVal cevent As ConvertEventArgs)
+            MyBase.OnParse(cevent)
+            Dim type As Type = cevent.DesiredType
+            Dim blank As Boolean = IsNull(cevent.Value) OrElse (type IsNot GetType(String) AndAlso TypeOf cevent.Value Is String AndAlso String.IsNullOrWhiteSpace(CStr(cevent.Value)))
+            If blank AndAlso type IsNot Nothing AndAlso (Not type.IsValueType OrElse Nullable.GetUnderlyingType(type) IsNot Nothing) Then
+                cevent.Value = Nothing
+            End If
+        End Sub
+
+        Private Shared Function IsNull(ByVal value As Object) As Boolean
+            Return value Is Nothing OrElse TypeOf value Is DBNull
+        End Function
+
+    End Class
+
+End Namespace

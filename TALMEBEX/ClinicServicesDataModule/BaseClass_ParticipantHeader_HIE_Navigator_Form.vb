@@ -170,6 +170,10 @@ Namespace ClinicServicesDataModule
         End Sub
 
         Private Sub bsParticipant_CurrentChanged(ByVal sender As Object, ByVal e As EventArgs) Handles bsParticipant.CurrentChanged
+            ' Mono reads the chosen participant's records at the records' old position before it
+            ' resets it, so the records go back to the first one here, before they are re-read.
+            Dim records As BindingSource = baseNavigatorUserControl.BindingSource
+            If records IsNot Nothing AndAlso records.Count > 0 Then records.Position = 0
             ParticipantHeaderCurrentChanged()
         End Sub
 
@@ -235,14 +239,18 @@ Namespace ClinicServicesDataModule
         End Sub
 
         ''' <summary>
-        ''' Adds a record through the navigator's BindingSource; an added record opens for editing.
+        ''' Adds a record through the navigator's BindingSource; an added record becomes the
+        ''' current one (Mono's AddNew leaves the position) and opens for editing.
         ''' </summary>
         Protected Overridable Sub OnAddNewItemClick()
             Dim records As BindingSource = baseNavigatorUserControl.BindingSource
             Dim count As Integer = records.Count
             records.AllowNew = True
             records.AddNew()
-            If records.Count > count Then MakeReadOnly(False)
+            If records.Count > count Then
+                records.Position = records.Count - 1
+                MakeReadOnly(False)
+            End If
         End Sub
 
         Protected Overridable Sub OnEditItemClick()

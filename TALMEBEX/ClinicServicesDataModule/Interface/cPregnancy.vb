@@ -44,7 +44,7 @@ Namespace ClinicServicesDataModule.Interface.BusinessEntities
         Public Sub New(ByVal isNew As Boolean, ByVal participantId As Guid)
             Me.New()
             Me.isNew = isNew
-            ParticipantID = participantId
+            Me.ParticipantID = participantId
             EffectiveDt = DateTimeOffset.Now
             InsertDt = EffectiveDt
         End Sub

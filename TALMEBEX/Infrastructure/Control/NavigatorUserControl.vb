@@ -32,12 +32,12 @@ Namespace Infrastructure.Control
 
         Public Sub New()
             lblNavigator = New Label With {.AutoSize = True, .Margin = New Padding(3, 8, 3, 0)}
-            btnPrevious = NewButton("<", 26)
-            cboRecords = New RecordList With {.DropDownStyle = ComboBoxStyle.DropDownList, .Width = 130, .Margin = New Padding(3, 5, 3, 0)}
-            btnNext = NewButton(">", 26)
-            btnAdd = NewButton("Add", 60)
-            btnEdit = NewButton("Edit", 60)
-            btnDelete = NewButton("Delete", 60)
+            btnPrevious = NewButton("btnPrevious", "<", 26)
+            cboRecords = New RecordList With {.Name = "cboRecords", .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 130, .Margin = New Padding(3, 5, 3, 0)}
+            btnNext = NewButton("btnNext", ">", 26)
+            btnAdd = NewButton("btnNavigatorAdd", "Add", 60)
+            btnEdit = NewButton("btnNavigatorEdit", "Edit", 60)
+            btnDelete = NewButton("btnNavigatorDelete", "Delete", 60)
 
             Dim row As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .WrapContents = False}
             row.Controls.AddRange(New System.Windows.Forms.Control() {lblNavigator, btnPrevious, cboRecords, btnNext, btnAdd, btnEdit, btnDelete})
@@ -46,8 +46,8 @@ Namespace Infrastructure.Control
             UpdateNavigation()
         End Sub
 
-        Private Shared Function NewButton(ByVal text As String, ByVal width As Integer) As Button
-            Return New Button With {.Text = text, .Width = width, .Height = 23, .Margin = New Padding(3, 4, 3, 0)}
+        Private Shared Function NewButton(ByVal name As String, ByVal text As String, ByVal width As Integer) As Button
+            Return New Button With {.Name = name, .Text = text, .Width = width, .Height = 23, .Margin = New Padding(3, 4, 3, 0)}
         End Function
 
         ''' <summary>The records; the list shows them and choosing one moves its position.</summary>

@@ -9,6 +9,8 @@ Namespace Infrastructure.Interface.BusinessEntities
     Public Class ClientList(Of T)
         Inherits BindingList(Of T)
 
+        Private _pending As Queue(Of ListChangedEventArgs)
+
         Public Sub New()
         End Sub
 
@@ -17,6 +19,25 @@ Namespace Infrastructure.Interface.BusinessEntities
         ''' </summary>
         Public Sub New(ByVal items As IEnumerable(Of T))
             MyBase.New(items.ToList())
+        End Sub
+
+        ''' <summary>
+        ''' Changes that the handlers of a change notification make are notified after it, not
+        ''' inside it: a .NET BindingSource does not pass them on inside, Mono's does.
+        ''' </summary>
+        Protected Overrides Sub OnListChanged(ByVal e As ListChangedEventArgs)
+            If _pending IsNot Nothing Then
+                _pending.Enqueue(e)
+                Return
+            End If
+            _pending = New Queue(Of ListChangedEventArgs)({e})
+            Try
+                While _pending.Count > 0
+                    MyBase.OnListChanged(_pending.Dequeue())
+                End While
+            Finally
+                _pending = Nothing
+            End Try
         End Sub
 
         ''' <summary>

@@ -275,6 +275,9 @@ Partial Public Class Pregnancy
     End Sub
 
     Private Sub bsParticipant_CurrentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles bsParticipant.CurrentChanged
+        ' Mono reads the infants at the records' old position while the new participant's
+        ' records come in, so they are detached until the move is done.
+        Me.bsInfantBorn.DataSource = Nothing
         ' A participant change always returns the panel to read-only.
         MakeReadOnly(True)
 
@@ -602,6 +605,10 @@ Partial Public Class Pregnancy
     Private Sub bsParticipant_PositionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles bsParticipant.PositionChanged
         ' Mono's BindingSource raises this while InitializeComponent sets it up, before the presenter is given.
         If _presenter Is Nothing Then Exit Sub
+        If Me.bsInfantBorn.DataSource Is Nothing Then
+            Me.bsInfantBorn.DataMember = "cInfantBornList"
+            Me.bsInfantBorn.DataSource = Me.bsPregnancy
+        End If
         CheckdedchangedCheck(CurrentPregnancy)
         _presenter.CalculateWeeksGestation(CurrentPregnancy)
         RefreshUIGestationValues()

@@ -17,6 +17,10 @@ Friend NotInheritable Class Driver
     Public ReadOnly DataFile As String = IO.Path.GetTempFileName()
     Public Shell As ShellForm
     Public Panel As Pregnancy
+    ''' <summary>
+    ''' What the user does in each dialog before answering it.
+    ''' </summary>
+    Public OnDialog As Action(Of Form)
 
     Public Sub New(Optional ByVal change As Action(Of cClinicData) = Nothing)
         IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ClinicData.xml"), DataFile, True)
@@ -60,7 +64,9 @@ Friend NotInheritable Class Driver
     ''' Clicks the named button (the first one found: the navigator's come before the panel's).
     ''' </summary>
     Public Sub Click(ByVal name As String, Optional ByVal inside As Control = Nothing)
-        DirectCast(If(inside, Shell).Controls.Find(name, True).First(), Button).PerformClick()
+        Dim button As Button = DirectCast(If(inside, Shell).Controls.Find(name, True).First(), Button)
+        button.Focus()
+        button.PerformClick()
         Pump()
     End Sub
 
@@ -115,12 +121,15 @@ Friend NotInheritable Class Driver
     ''' </summary>
     Public Function Answer(ByVal action As Action, ByVal ParamArray answers As DialogResult()) As List(Of String)
         Dim texts As New List(Of String)
+        Dim answered As New List(Of Form)
         Using timer As New Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
                                        Dim dialog As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
-                                       If dialog Is Nothing Then Return
+                                       If dialog Is Nothing OrElse answered.Contains(dialog) Then Return
+                                       answered.Add(dialog)
                                        Dim text As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                        texts.Add(If(text Is Nothing, dialog.Text, CStr(text.GetValue(dialog))))
+                                       If text Is Nothing AndAlso OnDialog IsNot Nothing Then OnDialog(dialog)
                                        dialog.DialogResult = answers(Math.Min(texts.Count, answers.Length) - 1)
                                    End Sub
             timer.Start()
@@ -137,7 +146,7 @@ Friend NotInheritable Class Driver
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Answer(Sub() Shell.Close(), DialogResult.No)
+        If Not Shell.IsDisposed Then Answer(Sub() Shell.Close(), DialogResult.No)
         Shell.Dispose()
         IO.File.Delete(DataFile)
     End Sub

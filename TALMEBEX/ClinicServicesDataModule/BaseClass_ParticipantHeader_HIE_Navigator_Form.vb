@@ -164,13 +164,15 @@ Namespace ClinicServicesDataModule
             If _workItem.State.TryGetValue(ShowOverAgeAndDeceasedKey, showAll) AndAlso CBool(showAll) Then
                 participants = New ClientList(Of cParticipant)(_service.BenefitFamily.CurrentParticipantsIncludingDeceasedAndOveraged)
             End If
+            ' Mono reads the new list at the old position before it moves it into the list.
+            If bsParticipant.Count > 0 Then bsParticipant.Position = 0
             bsParticipant.DataSource = participants
             cboParticipant.DataSource = bsParticipant
             If participants.Contains(chosen) Then bsParticipant.Position = participants.IndexOf(chosen)
         End Sub
 
         Private Sub bsParticipant_CurrentChanged(ByVal sender As Object, ByVal e As EventArgs) Handles bsParticipant.CurrentChanged
-            ' Mono reads the chosen participant's records at the records' old position before it
+            ' Mono shows the chosen participant's records at the records' old position before it
             ' resets it, so the records go back to the first one here, before they are re-read.
             Dim records As BindingSource = baseNavigatorUserControl.BindingSource
             If records IsNot Nothing AndAlso records.Count > 0 Then records.Position = 0

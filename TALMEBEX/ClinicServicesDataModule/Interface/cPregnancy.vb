@@ -273,7 +273,7 @@ Namespace ClinicServicesDataModule.Interface.BusinessEntities
                 Return Convert(PrePregnancy, 1 / LbsPerKg)
             End Get
             Set(ByVal value As Decimal?)
-                PrePregnancy = Convert(value, LbsPerKg)
+                If Not Nullable.Equals(value, PrePregnancyKg) Then PrePregnancy = Convert(value, LbsPerKg)
             End Set
         End Property
 
@@ -291,7 +291,7 @@ Namespace ClinicServicesDataModule.Interface.BusinessEntities
                 Return Convert(WeightGained, 1 / LbsPerKg)
             End Get
             Set(ByVal value As Decimal?)
-                WeightGained = Convert(value, LbsPerKg)
+                If Not Nullable.Equals(value, WeightGainedKg) Then WeightGained = Convert(value, LbsPerKg)
             End Set
         End Property
 

@@ -32,7 +32,7 @@ Namespace Infrastructure.Control
         ' Only a change of this binding's field, or of the whole item, is read; a focused
         ' control is left alone, so what the user is typing is not overwritten.
         Private Sub DataSource_ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
-            If e.ListChangedType <> ListChangedType.ItemChanged OrElse Not IsBinding OrElse Me.Control.ContainsFocus Then Return
+            If e.ListChangedType <> ListChangedType.ItemChanged OrElse Not IsBinding OrElse Me.Control.ContainsFocus OrElse Removed Then Return
             If e.NewIndex <> BindingManagerBase.Position Then Return
             If e.PropertyDescriptor Is Nothing OrElse e.PropertyDescriptor.Name = BindingMemberInfo.BindingField Then ReadValue()
         End Sub
@@ -40,6 +40,12 @@ Namespace Infrastructure.Control
         ' Nothing from the data source: blank text or unchecked.
         Protected Overrides Sub OnFormat(ByVal cevent As ConvertEventArgs)
             MyBase.OnFormat(cevent)
+            ' Mono goes on showing data through a binding that another has replaced: the control
+            ' keeps what it shows.
+            If Removed Then
+                cevent.Value = TypeDescriptor.GetProperties(Me.Control).Find(PropertyName, True).GetValue(Me.Control)
+                Return
+            End If
             If IsNull(cevent.Value) Then
                 If cevent.DesiredType Is GetType(String) Then
                     cevent.Value = String.Empty
@@ -53,12 +59,35 @@ Namespace Infrastructure.Control
         ' or reference type; text stays text for a String property.
         Protected Overrides Sub OnParse(ByVal cevent As ConvertEventArgs)
             MyBase.OnParse(cevent)
+            ' Mono writes every binding, changed or not, and goes on writing a binding that another
+            ' has replaced: these give the data source its own value back.
+            Dim current As Object = TypeDescriptor.GetProperties(BindingManagerBase.Current).Find(BindingMemberInfo.BindingField, True).GetValue(BindingManagerBase.Current)
+            Dim shown As Object = current
+            If TypeOf cevent.Value Is String Then
+                shown = If(current Is Nothing, String.Empty, Convert.ToString(current))
+            ElseIf TypeOf cevent.Value Is Boolean AndAlso current Is Nothing Then
+                shown = False
+            End If
+            If Removed OrElse Equals(cevent.Value, shown) Then
+                cevent.Value = current
+                Return
+            End If
             Dim type As Type = cevent.DesiredType
             Dim blank As Boolean = IsNull(cevent.Value) OrElse (type IsNot GetType(String) AndAlso TypeOf cevent.Value Is String AndAlso String.IsNullOrWhiteSpace(CStr(cevent.Value)))
             If blank AndAlso type IsNot Nothing AndAlso (Not type.IsValueType OrElse Nullable.GetUnderlyingType(type) IsNot Nothing) Then
                 cevent.Value = Nothing
             End If
         End Sub
+
+        ''' <summary>
+        ''' True once another binding serves this one's control property.
+        ''' </summary>
+        Private ReadOnly Property Removed() As Boolean
+            Get
+                Dim holder As Binding = Me.Control.DataBindings(PropertyName)
+                Return holder IsNot Nothing AndAlso holder IsNot Me
+            End Get
+        End Property
 
         Private Shared Function IsNull(ByVal value As Object) As Boolean
             Return value Is Nothing OrElse TypeOf value Is DBNull

@@ -35,7 +35,7 @@ Public Class ShellForm
         Dim commands As New Panel With {.Dock = DockStyle.Top, .Height = 32}
         commands.Controls.AddRange(New Control() {btnSave, btnRefresh, chkShowAll, btnClose})
         Controls.AddRange(New Control() {pnlPanel, lstMessages, commands})
-        ClientSize = New Size(900, 660)
+        ClientSize = New Size(960, 700)
         Text = "TALMEBEX Clinic Services"
     End Sub
 

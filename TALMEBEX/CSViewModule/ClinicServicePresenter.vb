@@ -121,7 +121,7 @@ Namespace CSViewModule
 
         Public Sub DisplayHIEData(ByVal server As Byte, ByVal data As DataTable)
             Using popup As New Form With {.Text = "HIE Records (server " & server & ")", .Size = New Size(720, 260), .StartPosition = FormStartPosition.CenterParent}
-                popup.Controls.Add(New DataGridView With {.Name = "grdHIE", .Dock = DockStyle.Fill, .ReadOnly = True, .DataSource = data})
+                popup.Controls.Add(New DataGridView With {.Name = "grdHIE", .Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .DataSource = data})
                 popup.ShowDialog()
             End Using
         End Sub

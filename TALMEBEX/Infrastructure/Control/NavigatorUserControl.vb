@@ -16,13 +16,13 @@ Namespace Infrastructure.Control
         Public Event MoveNextItemClick As EventHandler
         Public Event MovePreviousItemClick As EventHandler
 
-        Friend WithEvents lblNavigator As Label
-        Friend WithEvents btnPrevious As Button
-        Friend WithEvents cboRecords As ComboBox
-        Friend WithEvents btnNext As Button
-        Friend WithEvents btnAdd As Button
-        Friend WithEvents btnEdit As Button
-        Friend WithEvents btnDelete As Button
+        Friend ReadOnly lblNavigator As New Label With {.AutoSize = True, .Margin = New Padding(3, 8, 3, 0)}
+        Friend WithEvents btnPrevious As Button = NewButton("btnPrevious", "<", 26)
+        Friend ReadOnly cboRecords As New ComboBox With {.Name = "cboRecords", .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 130, .Margin = New Padding(3, 5, 3, 0)}
+        Friend WithEvents btnNext As Button = NewButton("btnNext", ">", 26)
+        Friend WithEvents btnAdd As Button = NewButton("btnNavigatorAdd", "Add", 60)
+        Friend WithEvents btnEdit As Button = NewButton("btnNavigatorEdit", "Edit", 60)
+        Friend WithEvents btnDelete As Button = NewButton("btnNavigatorDelete", "Delete", 60)
 
         Private WithEvents _bindingSource As System.Windows.Forms.BindingSource
         Private _displayMember As String = String.Empty
@@ -31,14 +31,6 @@ Namespace Infrastructure.Control
         Private _resetting As Boolean = False
 
         Public Sub New()
-            lblNavigator = New Label With {.AutoSize = True, .Margin = New Padding(3, 8, 3, 0)}
-            btnPrevious = NewButton("btnPrevious", "<", 26)
-            cboRecords = New RecordList With {.Name = "cboRecords", .DropDownStyle = ComboBoxStyle.DropDownList, .Width = 130, .Margin = New Padding(3, 5, 3, 0)}
-            btnNext = NewButton("btnNext", ">", 26)
-            btnAdd = NewButton("btnNavigatorAdd", "Add", 60)
-            btnEdit = NewButton("btnNavigatorEdit", "Edit", 60)
-            btnDelete = NewButton("btnNavigatorDelete", "Delete", 60)
-
             Dim row As New FlowLayoutPanel With {.Dock = DockStyle.Fill, .WrapContents = False}
             row.Controls.AddRange(New System.Windows.Forms.Control() {lblNavigator, btnPrevious, cboRecords, btnNext, btnAdd, btnEdit, btnDelete})
             Controls.Add(row)
@@ -63,110 +55,69 @@ Namespace Infrastructure.Control
             End Set
         End Property
 
-        Public Property DisplayMember As String
-            Get
-                Return _displayMember
-            End Get
+        Public WriteOnly Property DisplayMember As String
             Set(ByVal value As String)
                 _displayMember = If(value, String.Empty)
                 ApplyMembers()
             End Set
         End Property
 
-        Public Property ValueMember As String
-            Get
-                Return _valueMember
-            End Get
+        Public WriteOnly Property ValueMember As String
             Set(ByVal value As String)
                 _valueMember = If(value, String.Empty)
                 ApplyMembers()
             End Set
         End Property
 
-        Public Property NavigatorLabelText As String
-            Get
-                Return lblNavigator.Text
-            End Get
+        Public WriteOnly Property NavigatorLabelText As String
             Set(ByVal value As String)
                 lblNavigator.Text = value
             End Set
         End Property
 
         ''' <summary>When False the list and the move buttons are disabled.</summary>
-        Public Property EnableNavigation As Boolean
-            Get
-                Return _enableNavigation
-            End Get
+        Public WriteOnly Property EnableNavigation As Boolean
             Set(ByVal value As Boolean)
                 _enableNavigation = value
                 UpdateNavigation()
             End Set
         End Property
 
-        ' Enabled and Visible of a child also reflect its parent, so the settings are kept here.
-        Private _addEnabled As Boolean = True
-        Private _editEnabled As Boolean = True
-        Private _deleteEnabled As Boolean = True
-        Private _addUsed As Boolean = True
-        Private _editUsed As Boolean = True
-        Private _deleteUsed As Boolean = True
-
         Public Property NavigatorAddIsEnabled As Boolean
             Get
-                Return _addEnabled
+                Return btnAdd.Enabled
             End Get
             Set(ByVal value As Boolean)
-                _addEnabled = value
                 btnAdd.Enabled = value
             End Set
         End Property
 
-        Public Property NavigatorEditIsEnabled As Boolean
-            Get
-                Return _editEnabled
-            End Get
+        Public WriteOnly Property NavigatorEditIsEnabled As Boolean
             Set(ByVal value As Boolean)
-                _editEnabled = value
                 btnEdit.Enabled = value
             End Set
         End Property
 
-        Public Property NavigatorDeleteIsEnabled As Boolean
-            Get
-                Return _deleteEnabled
-            End Get
+        Public WriteOnly Property NavigatorDeleteIsEnabled As Boolean
             Set(ByVal value As Boolean)
-                _deleteEnabled = value
                 btnDelete.Enabled = value
             End Set
         End Property
 
-        Public Property NavigatorAddIsUsed As Boolean
-            Get
-                Return _addUsed
-            End Get
+        Public WriteOnly Property NavigatorAddIsUsed As Boolean
             Set(ByVal value As Boolean)
-                _addUsed = value
                 btnAdd.Visible = value
             End Set
         End Property
 
-        Public Property NavigatorEditIsUsed As Boolean
-            Get
-                Return _editUsed
-            End Get
+        Public WriteOnly Property NavigatorEditIsUsed As Boolean
             Set(ByVal value As Boolean)
-                _editUsed = value
                 btnEdit.Visible = value
             End Set
         End Property
 
-        Public Property NavigatorDeleteIsUsed As Boolean
-            Get
-                Return _deleteUsed
-            End Get
+        Public WriteOnly Property NavigatorDeleteIsUsed As Boolean
             Set(ByVal value As Boolean)
-                _deleteUsed = value
                 btnDelete.Visible = value
             End Set
         End Property
@@ -184,7 +135,6 @@ Namespace Infrastructure.Control
                 If position >= 0 AndAlso position < cboRecords.Items.Count AndAlso cboRecords.SelectedIndex <> position Then
                     cboRecords.SelectedIndex = position
                 End If
-                DirectCast(cboRecords, RecordList).RefreshCurrent()
                 UpdateNavigation()
             Finally
                 _resetting = False
@@ -242,15 +192,6 @@ Namespace Infrastructure.Control
         Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDelete.Click
             RaiseEvent DeleteItemClick(Me, EventArgs.Empty)
         End Sub
-
-        ' A ComboBox that can redraw the text of its selected record.
-        Private Class RecordList
-            Inherits ComboBox
-
-            Public Sub RefreshCurrent()
-                If SelectedIndex >= 0 AndAlso SelectedIndex < Items.Count Then RefreshItem(SelectedIndex)
-            End Sub
-        End Class
 
     End Class
 

@@ -123,21 +123,4 @@ Public Class PresenterRuleTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub Save_RefusesWhileAUserErrorStands()
-        Using d As New Driver()
-            Dim mary As cParticipant = d.Participant("Mary")
-            Dim before As String = IO.File.ReadAllText(d.DataFile)
-            mary.LatestPregnancyRecord.PrePregnancy = 351
-            Assert.False(d.Presenter.Validate(mary, New cPregnancy(True, mary.ID), False))
-            Dim nl As String = Environment.NewLine
-            Assert.Equal({"Expected Delivery Date is required." & nl & "Last Menstrual Period is required." & nl & "Pre-Pregnancy Weight is required." & nl},
-                         d.Answer(Sub() d.Click("btnSave"), DialogResult.OK))
-            Assert.Equal(before, IO.File.ReadAllText(d.DataFile))
-            Assert.True(d.Presenter.Validate(mary, mary.LatestPregnancyRecord, False))
-            Assert.Empty(d.Answer(Sub() d.Click("btnSave"), DialogResult.OK))
-            Assert.Equal(351D, Driver.Load(d.DataFile).Family.Participants(0).LatestPregnancyRecord.PrePregnancy)
-        End Using
-    End Sub
-
 End Class

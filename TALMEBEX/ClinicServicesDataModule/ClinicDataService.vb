@@ -36,7 +36,6 @@ Namespace ClinicServicesDataModule
         Private Shared ReadOnly Serializer As New DataContractSerializer(GetType(cClinicData))
         Private ReadOnly _dataFile As String
         Private ReadOnly _data As cClinicData
-        Private _infantBornList As ClientList(Of cInfantBorn)
 
         Public Sub New(ByVal dataFile As String)
             _dataFile = dataFile
@@ -52,13 +51,6 @@ Namespace ClinicServicesDataModule
         End Property
 
         Public Property InfantBornList() As ClientList(Of cInfantBorn) Implements IClinicServicesDataModuleService.InfantBornList
-            Get
-                Return _infantBornList
-            End Get
-            Set(ByVal value As ClientList(Of cInfantBorn))
-                _infantBornList = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' Stamps the new and changed pregnancy records, writes the data file and makes the

@@ -92,7 +92,7 @@ Namespace CSViewModule
         ''' refused once the unit's edit window has passed.
         ''' </summary>
         Public Function GetAccess(ByVal unit As String, ByVal insertDate As DateTimeOffset) As IUnitAccess
-            Dim access As UnitAccess = WorkItem.Services.Get(Of IUnitAccessService)(True).GetUnitAccess(unit)
+            Dim access As UnitAccess = DirectCast(GetAccess(unit), UnitAccess)
             If access Is Nothing OrElse access.EditWindowDays Is Nothing OrElse _
                 insertDate >= DateTimeOffset.Now.AddDays(-access.EditWindowDays.Value) Then
                 Return access

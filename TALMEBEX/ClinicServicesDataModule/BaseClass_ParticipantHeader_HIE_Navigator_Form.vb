@@ -23,7 +23,6 @@ Namespace ClinicServicesDataModule
         Private _service As IClinicServicesDataModuleService
         Private _hieExchange As HIEExchangeClient
         Private _workItem As WorkItem
-        Private _headerText As String
 
         ''' <summary>
         ''' Set once the panel is shown; until then the panel does not validate.
@@ -127,10 +126,9 @@ Namespace ClinicServicesDataModule
 
         Public Property HeaderText() As String
             Get
-                Return _headerText
+                Return lblHeaderText.Text
             End Get
             Set(ByVal value As String)
-                _headerText = value
                 lblHeaderText.Text = value
             End Set
         End Property

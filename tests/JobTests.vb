@@ -25,7 +25,9 @@ Public Class JobTests
     <Fact>
     Public Sub ChooseParticipant_PanelAndAccessFollow()
         Using d As New Driver()
+            d.Click("btnNext")
             d.Choose("Linda")
+            Assert.Equal(24.4D, d.Participant("Mary").cPregnancyList(0).PrePregnancyBMI)
             Assert.Equal("Breastfeeding", d.Find(Of Label)("lblCategoryData").Text)
             Assert.Equal("03/15/2026", d.Find(Of WICDateTimePicker)("DtActualDelDate").Text)
             Assert.Equal(New String() {"Noah Example"}, d.Find(Of ListBox)("lstPopup").Items.Cast(Of cInfantBorn)().Select(Function(i) i.InfantFullName).ToArray())
@@ -35,6 +37,11 @@ Public Class JobTests
             Assert.Equal("Infant", d.Find(Of Label)("lblCategoryData").Text)
             Assert.False(d.Find(Of Button)("btnNavigatorAdd").Enabled)
             Assert.False(d.Find(Of Button)("btnNavigatorEdit").Enabled)
+            For Each field As String In New String() {"dtmExpecDelDate", "DtActualDelDate", "txtActualBabyNr", "lblWeeksGestationData", "lblmodifiedDate"}
+                Assert.Equal("", d.Find(Of Control)(field).Text.Trim())
+            Next
+            d.Choose("Mary")
+            Assert.Equal("02/01/2024", d.Find(Of ComboBox)("cboRecords").Text)
             d.Choose("Linda")
             Assert.Equal(1, d.Find(Of ListBox)("lstPopup").Items.Count)
         End Using

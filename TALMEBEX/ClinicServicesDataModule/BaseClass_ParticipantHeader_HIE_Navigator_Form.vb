@@ -170,10 +170,16 @@ Namespace ClinicServicesDataModule
         End Sub
 
         Private Sub bsParticipant_CurrentChanged(ByVal sender As Object, ByVal e As EventArgs) Handles bsParticipant.CurrentChanged
-            ' Mono shows the chosen participant's records at the records' old position before it
-            ' resets it, so the records go back to the first one here, before they are re-read.
+            ' Mono raises this before the records follow the chosen participant, and keeps their
+            ' old position: they are joined again here, so that every handler sees her own
+            ' records, from the first.
             Dim records As BindingSource = baseNavigatorUserControl.BindingSource
-            If records IsNot Nothing AndAlso records.Count > 0 Then records.Position = 0
+            If records IsNot Nothing AndAlso records.DataSource Is bsParticipant Then
+                Dim member As String = records.DataMember
+                records.DataSource = Nothing
+                records.DataMember = member
+                records.DataSource = bsParticipant
+            End If
             ParticipantHeaderCurrentChanged()
         End Sub
 

@@ -170,7 +170,8 @@ Namespace Infrastructure.Control
 
         Private Sub BindingSource_ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs) Handles _bindingSource.ListChanged
             If e.ListChangedType = ListChangedType.Reset OrElse e.ListChangedType = ListChangedType.PropertyDescriptorChanged Then ApplyMembers()
-            UpdateNavigation()
+            ' Mono's list shows no record once its records come back after an empty list.
+            ResetCurrent()
         End Sub
 
         Private Sub btnPrevious_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnPrevious.Click

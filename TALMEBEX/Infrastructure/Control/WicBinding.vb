@@ -32,6 +32,14 @@ Namespace Infrastructure.Control
         ' Only a change of this binding's field, or of the whole item, is read; a focused
         ' control is left alone, so what the user is typing is not overwritten.
         Private Sub DataSource_ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
+            ' Mono goes on showing the last record once the list is empty; .NET shows it empty.
+            If Me.Control IsNot Nothing AndAlso Not Removed AndAlso BindingManagerBase IsNot Nothing AndAlso BindingManagerBase.Count = 0 Then
+                Dim field As PropertyDescriptor = TypeDescriptor.GetProperties(Me.Control).Find(PropertyName, True)
+                Dim blank As New ConvertEventArgs(Nothing, field.PropertyType)
+                OnFormat(blank)
+                field.SetValue(Me.Control, blank.Value)
+                Return
+            End If
             If e.ListChangedType <> ListChangedType.ItemChanged OrElse Not IsBinding OrElse Me.Control.ContainsFocus OrElse Removed Then Return
             If e.NewIndex <> BindingManagerBase.Position Then Return
             If e.PropertyDescriptor Is Nothing OrElse e.PropertyDescriptor.Name = BindingMemberInfo.BindingField Then ReadValue()

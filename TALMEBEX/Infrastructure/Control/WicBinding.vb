@@ -29,8 +29,6 @@ Namespace Infrastructure.Control
             If list IsNot Nothing Then AddHandler list.ListChanged, AddressOf DataSource_ListChanged
         End Sub
 
-        ' Only a change of this binding's field, or of the whole item, is read; a focused
-        ' control is left alone, so what the user is typing is not overwritten.
         Private Sub DataSource_ListChanged(ByVal sender As Object, ByVal e As ListChangedEventArgs)
             ' Mono goes on showing the last record once the list is empty; .NET shows it empty.
             If Me.Control IsNot Nothing AndAlso Not Removed AndAlso BindingManagerBase IsNot Nothing AndAlso BindingManagerBase.Count = 0 Then
@@ -40,6 +38,8 @@ Namespace Infrastructure.Control
                 field.SetValue(Me.Control, blank.Value)
                 Return
             End If
+            ' Only a change of this binding's field, or of the whole item, is read; a focused
+            ' control is left alone, so what the user is typing is not overwritten.
             If e.ListChangedType <> ListChangedType.ItemChanged OrElse Not IsBinding OrElse Me.Control.ContainsFocus OrElse Removed Then Return
             If e.NewIndex <> BindingManagerBase.Position Then Return
             If e.PropertyDescriptor Is Nothing OrElse e.PropertyDescriptor.Name = BindingMemberInfo.BindingField Then ReadValue()

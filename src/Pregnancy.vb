@@ -455,7 +455,7 @@ Partial Public Class Pregnancy
         Dim monthsfromlastrecord As Integer = 0
         ' Today's date with no time part, so the month difference is not affected by the clock
         ' time.
-        Dim currentdate As Date = CDate(Date.Now.ToString("MM/dd/yyyy"))
+        Dim currentdate As Date = Date.Today
         Dim latestPregnancy As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy = currentpart.LatestPregnancyRecord
 
         ' If you open a new pregnancy record the system looks at the previous record and counts the months since the previous record. 

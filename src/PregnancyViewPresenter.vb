@@ -289,16 +289,14 @@ Public Class PregnancyViewPresenter
     ''' Rebuilds errors and _strErrormsg on every call. Returns True when no message has UserError
     ''' priority, False otherwise. Only messages appended to _strErrormsg make Save refuse later.
     ''' </summary>
-    Public Function Validate(participantlist As cParticipant, listpregnancy As cPregnancy,
+    Public Function Validate(currentparticipant As cParticipant, pregnancy As cPregnancy,
                              ByVal metricchecked As Boolean) As Boolean
-        Dim iserror As Boolean = True
+        Dim isValid As Boolean = True
         _strErrormsg = New Text.StringBuilder
         Dim errormsgService As IErrorMessageService = WorkItem.Services.Get(Of IErrorMessageService)()
         errors = New ClientList(Of cErrorMessage)
 
-        Dim currentparticipant = participantlist
-
-        Dim results = Microsoft.Practices.EnterpriseLibrary.Validation.Validation.Validate(listpregnancy)
+        Dim results = Microsoft.Practices.EnterpriseLibrary.Validation.Validation.Validate(pregnancy)
 
         ' Each validation result message must be a numeric error id, because Convert.ToInt32 fails
         ' on anything else. Only UserError results are added to the text that blocks Save.
@@ -313,15 +311,15 @@ Public Class PregnancyViewPresenter
         Next
 
         ' Copies the participant's weeks gestation onto the pregnancy before any rule is checked.
-        listpregnancy.WeeksGestation = currentparticipant.WeeksGestation
+        pregnancy.WeeksGestation = currentparticipant.WeeksGestation
         'validate based on participant pregnant or not pregnant
         If currentparticipant.IsPregnant Then
             'validate based on participant pregnancy exists
-            If listpregnancy.ExpectedDeliveryDt IsNot Nothing Then
+            If pregnancy.ExpectedDeliveryDt IsNot Nothing Then
                 ' The EDD may be at most 280 days (40 weeks) after EffectiveDt. A later date is an
                 ' error that blocks saving.
-                Dim explastallowed = listpregnancy.EffectiveDt.AddDays(280)
-                If listpregnancy.ExpectedDeliveryDt > explastallowed Then
+                Dim explastallowed = pregnancy.EffectiveDt.AddDays(280)
+                If pregnancy.ExpectedDeliveryDt > explastallowed Then
                     Dim _error As cErrorMessage = errormsgService.GetErrorMessage(10033)
                     _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Expected Delivery Date")
                     errors.Add(_error)
@@ -333,18 +331,18 @@ Public Class PregnancyViewPresenter
 
         ' The weight range checks are inclusive of both limits. They add to the shown list only,
         ' never to _strErrormsg, so on their own they do not stop Save.
-        If listpregnancy.PrepregnancyWtLB IsNot Nothing Then
-            If ((listpregnancy.PrepregnancyWtLB >= PrePregnancyWeightMin) _
-                AndAlso (listpregnancy.PrepregnancyWtLB <= PrePregnancyWeightMax)) = False Then
+        If pregnancy.PrepregnancyWtLB IsNot Nothing Then
+            If ((pregnancy.PrepregnancyWtLB >= PrePregnancyWeightMin) _
+                AndAlso (pregnancy.PrepregnancyWtLB <= PrePregnancyWeightMax)) = False Then
                 Dim _error As cErrorMessage = errormsgService.GetErrorMessage(10031)
                 _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Pre-Pregnancy Weight")
                 errors.Add(_error)
             End If
         End If
 
-        If listpregnancy.WeightGain IsNot Nothing Then
-            If ((listpregnancy.WeightGain >= WeightGainedMin) _
-               AndAlso (listpregnancy.WeightGain <= WeightGainedMax)) = False Then
+        If pregnancy.WeightGain IsNot Nothing Then
+            If ((pregnancy.WeightGain >= WeightGainedMin) _
+               AndAlso (pregnancy.WeightGain <= WeightGainedMax)) = False Then
                 Dim _error As cErrorMessage = errormsgService.GetErrorMessage(10032)
                 _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Weight Gained this Pregnancy")
                 errors.Add(_error)
@@ -354,7 +352,7 @@ Public Class PregnancyViewPresenter
         'Breast Feeding 
         If currentparticipant.IsBreastfeeding Or currentparticipant.IsNotBreastfeeding Then
 
-            If listpregnancy.ActualDeliveryDt Is Nothing Then
+            If pregnancy.ActualDeliveryDt Is Nothing Then
                 Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9001)
                 _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Actual Delivery Date")
                 errors.Add(_error)
@@ -363,15 +361,15 @@ Public Class PregnancyViewPresenter
                 ' If the actual delivery date still equals the value originally loaded, the age
                 ' limits below are skipped. A stored date is therefore not flagged again as time
                 ' passes; only a newly entered or edited date is checked.
-                Dim actualdeliverydt As DateTimeOffset? = CType(listpregnancy.OriginalValues("ActualDeliveryDt"), DateTimeOffset?)
-                If (actualdeliverydt IsNot Nothing) AndAlso (actualdeliverydt.Equals(listpregnancy.ActualDeliveryDt) = True) Then
+                Dim actualdeliverydt As DateTimeOffset? = CType(pregnancy.OriginalValues("ActualDeliveryDt"), DateTimeOffset?)
+                If (actualdeliverydt IsNot Nothing) AndAlso (actualdeliverydt.Equals(pregnancy.ActualDeliveryDt) = True) Then
                     'WIC Bug 3539 If condition
                 Else
                     'WIC Bug 3539 If condition ends
                     If currentparticipant.IsBreastfeeding Then
                         ' A breastfeeding participant's ADD must be no older than 12 months before
                         ' today. A not-breastfeeding participant's limit is 6 months.
-                        If listpregnancy.ActualDeliveryDtDate < Today.AddMonths(-12) Then
+                        If pregnancy.ActualDeliveryDtDate < Today.AddMonths(-12) Then
                             Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9603)
                             _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Actual Delivery Date", 12)
                             errors.Add(_error)
@@ -379,7 +377,7 @@ Public Class PregnancyViewPresenter
                         End If
                     End If
                     If currentparticipant.IsNotBreastfeeding Then
-                        If listpregnancy.ActualDeliveryDtDate < Today.AddMonths(-6) Then
+                        If pregnancy.ActualDeliveryDtDate < Today.AddMonths(-6) Then
                             Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9603)
                             _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Actual Delivery Date", 6)
                             errors.Add(_error)
@@ -392,7 +390,7 @@ Public Class PregnancyViewPresenter
             End If
 
             If Not currentparticipant.IsVOCApplicationType Then
-                If listpregnancy.WeightGained Is Nothing Then
+                If pregnancy.WeightGained Is Nothing Then
                     Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9001)
                     _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Weight Gained This Pregnancy")
                     errors.Add(_error)
@@ -400,8 +398,8 @@ Public Class PregnancyViewPresenter
                 End If
             End If
             ' The live infant count is required unless No Live Birth is checked as True.
-            If listpregnancy.ActualBabyNr Is Nothing AndAlso _
-                Not (listpregnancy.NoLiveBirthIn IsNot Nothing AndAlso listpregnancy.NoLiveBirthIn.Value = True) Then
+            If pregnancy.ActualBabyNr Is Nothing AndAlso _
+                Not (pregnancy.NoLiveBirthIn IsNot Nothing AndAlso pregnancy.NoLiveBirthIn.Value = True) Then
                 Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9001)
                 _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "# Live Infants From This Pregnancy")
                 errors.Add(_error)
@@ -411,21 +409,21 @@ Public Class PregnancyViewPresenter
 
         'Pregnant based on Dt
         If currentparticipant.IsPregnant Then
-            If listpregnancy.NoLiveBirthIn IsNot Nothing AndAlso listpregnancy.NoLiveBirthIn.Value = True Then
-                If listpregnancy.ActualDeliveryDt Is Nothing Then
+            If pregnancy.NoLiveBirthIn IsNot Nothing AndAlso pregnancy.NoLiveBirthIn.Value = True Then
+                If pregnancy.ActualDeliveryDt Is Nothing Then
                     Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9001)
                     _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Actual Delivery Date")
                     errors.Add(_error)
                     _strErrormsg.AppendLine(_error.PublicErrorDc)
                 End If
             End If
-            If listpregnancy.ExpectedDeliveryDt Is Nothing Then
+            If pregnancy.ExpectedDeliveryDt Is Nothing Then
                 Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9001)
                 _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Expected Delivery Date")
                 errors.Add(_error)
                 _strErrormsg.AppendLine(_error.PublicErrorDc)
             End If
-            If listpregnancy.LastMenstrualPeriod Is Nothing Then
+            If pregnancy.LastMenstrualPeriod Is Nothing Then
                 Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9001)
                 _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Last Menstrual Period")
                 errors.Add(_error)
@@ -435,7 +433,7 @@ Public Class PregnancyViewPresenter
 
             ' This is True unless the participant is both VOC and pre-certified application type.
             If Not currentparticipant.IsVOCApplicationType OrElse Not currentparticipant.IsPreCertifiedApplicationType Then
-                If listpregnancy.PrePregnancy Is Nothing Then
+                If pregnancy.PrePregnancy Is Nothing Then
                     Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9001)
                     _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Pre-Pregnancy Weight")
                     errors.Add(_error)
@@ -446,10 +444,10 @@ Public Class PregnancyViewPresenter
 
         ' For a multifetal pregnancy the expected count must lie between 2 and 10 inclusive. A
         ' missing count fails too.
-        If listpregnancy.MultifetalIn Then
-            If listpregnancy.ExpectedBabyNr Is Nothing OrElse _
-                (listpregnancy.ExpectedBabyNr.Value > MaxExpectedBabyval Or _
-                listpregnancy.ExpectedBabyNr.Value < MinExpectedBabyval) Then
+        If pregnancy.MultifetalIn Then
+            If pregnancy.ExpectedBabyNr Is Nothing OrElse _
+                (pregnancy.ExpectedBabyNr.Value > MaxExpectedBabyval Or _
+                pregnancy.ExpectedBabyNr.Value < MinExpectedBabyval) Then
                 Dim _error As cErrorMessage = errormsgService.GetErrorMessage(10062)
                 _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "# Expected Babies", MinExpectedBabyval.ToString, MaxExpectedBabyval.ToString)
                 errors.Add(_error)
@@ -457,9 +455,9 @@ Public Class PregnancyViewPresenter
             End If
         Else
             'txtno of actual expected is enableD then currentpregnancu.expectedbabynr=nothing
-            listpregnancy.ExpectedBabyNr = Nothing
+            pregnancy.ExpectedBabyNr = Nothing
             'expected baby no and no live infants can not be entered together
-            If listpregnancy.ActualBabyNr Is Nothing OrElse Not listpregnancy.ActualBabyNr > 1 Then
+            If pregnancy.ActualBabyNr Is Nothing OrElse Not pregnancy.ActualBabyNr > 1 Then
             Else
                 Dim _error As cErrorMessage = errormsgService.GetErrorMessage(9133)
                 errors.Add(_error)
@@ -468,9 +466,9 @@ Public Class PregnancyViewPresenter
         End If
 
         ' When given, the live infant count must lie between 1 and 10 inclusive.
-        If listpregnancy.ActualBabyNr IsNot Nothing AndAlso _
-            (listpregnancy.ActualBabyNr.Value > MaxActualBabyval Or _
-            listpregnancy.ActualBabyNr.Value < MinActualBabyval) Then
+        If pregnancy.ActualBabyNr IsNot Nothing AndAlso _
+            (pregnancy.ActualBabyNr.Value > MaxActualBabyval Or _
+            pregnancy.ActualBabyNr.Value < MinActualBabyval) Then
             Dim _error As cErrorMessage = errormsgService.GetErrorMessage(10062)
             _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "# Live Infants From This Pregnancy", MinActualBabyval.ToString, MaxActualBabyval.ToString)
             errors.Add(_error)
@@ -483,29 +481,29 @@ Public Class PregnancyViewPresenter
         ' today is over 60 days past the EDD, an ADD after Date.MinValue exists, or No Live Birth
         ' is checked. Only the first reason found is shown. The message goes to the list, not to
         ' _strErrormsg.
-        If listpregnancy.isNew = False Then
+        If pregnancy.isNew = False Then
             Dim completeStr As String = String.Empty
             Dim isCompleted As Boolean = False
 
-            If listpregnancy.ExpectedDeliveryDt IsNot Nothing Then
+            If pregnancy.ExpectedDeliveryDt IsNot Nothing Then
                 ' On day 60 after the EDD this is still False; from day 61 it is True.
-                If Today.Date > listpregnancy.ExpectedDeliveryDt.Value.AddDays(60) Then
+                If Today.Date > pregnancy.ExpectedDeliveryDt.Value.AddDays(60) Then
                     isCompleted = True
                     completeStr = "Today is more than 60 days after the EDD"
                 End If
             End If
 
             If isCompleted = False Then
-                If listpregnancy.ActualDeliveryDt IsNot Nothing Then
-                    If listpregnancy.ActualDeliveryDt.Value > CType(Date.MinValue, DateTimeOffset) Then
+                If pregnancy.ActualDeliveryDt IsNot Nothing Then
+                    If pregnancy.ActualDeliveryDt.Value > CType(Date.MinValue, DateTimeOffset) Then
                         isCompleted = True
                         completeStr = "ADD is completed"
                     End If
                 End If
             End If
             If isCompleted = False Then
-                If listpregnancy.NoLiveBirthIn IsNot Nothing Then
-                    If listpregnancy.NoLiveBirthIn.Value = True Then
+                If pregnancy.NoLiveBirthIn IsNot Nothing Then
+                    If pregnancy.NoLiveBirthIn.Value = True Then
                         isCompleted = True
                         completeStr = "No Live Birth is checked"
                     End If
@@ -520,14 +518,14 @@ Public Class PregnancyViewPresenter
         ' True is returned only when no collected message has UserError priority.
         For Each _error As cErrorMessage In errors
             If _error.MessageBoxType.Value = ErrorPriority.UserError Then
-                iserror = False
+                isValid = False
                 Exit For
             End If
         Next
         DisplayErrorMessages(errors)
 
 
-        Return iserror
+        Return isValid
     End Function
 
     ''' <summary>
@@ -621,20 +619,20 @@ Public Class PregnancyViewPresenter
     ''' and if only the LMP is missing it is computed. When both or neither are missing, nothing
     ''' changes. A Nothing argument is not equal to Date.MinValue, so it counts as entered.
     ''' </summary>
-    Public Sub ChangeDateValues(listpregnancy As cPregnancy, expecteddate As Date?, Menstrualdate As Date?)
+    Public Sub ChangeDateValues(pregnancy As cPregnancy, expecteddate As Date?, Menstrualdate As Date?)
 
 
         If expecteddate.Equals(Date.MinValue) And Menstrualdate.Equals(Date.MinValue) = False Then
-            listpregnancy.ExpectedDeliveryDt = CType(listpregnancy.ComputeExpDelDate, DateTimeOffset?)
-            listpregnancy.ExpectedDeliveryDtDate = listpregnancy.ExpectedDeliveryDt.GetDateOnly
+            pregnancy.ExpectedDeliveryDt = CType(pregnancy.ComputeExpDelDate, DateTimeOffset?)
+            pregnancy.ExpectedDeliveryDtDate = pregnancy.ExpectedDeliveryDt.GetDateOnly
         End If
         If Menstrualdate.Equals(Date.MinValue) And expecteddate.Equals(Date.MinValue) = False Then
-            listpregnancy.LastMenstrualPeriod = CType(listpregnancy.ComputeLastMenstDate, DateTimeOffset?)
+            pregnancy.LastMenstrualPeriod = CType(pregnancy.ComputeLastMenstDate, DateTimeOffset?)
         End If
     End Sub
 
-    Public Sub ComputeLastMentDate(listpregnancy As cPregnancy, expecteddate As Date?, Menstrualdate As Date?)
-        listpregnancy.LastMenstrualPeriod = CType(listpregnancy.ComputeLastMenstDate, DateTimeOffset?)
+    Public Sub ComputeLastMentDate(pregnancy As cPregnancy, expecteddate As Date?, Menstrualdate As Date?)
+        pregnancy.LastMenstrualPeriod = CType(pregnancy.ComputeLastMenstDate, DateTimeOffset?)
     End Sub
 
     ''' <summary>
@@ -642,23 +640,23 @@ Public Class PregnancyViewPresenter
     ''' cleared. The pre-pregnancy weight is checked only while pregnant, and weight gain always.
     ''' _strErrormsg is not touched, so this never makes Save refuse.
     ''' </summary>
-    Public Sub Validate(participant As cParticipant, listpregnancy As cPregnancy)
+    Public Sub Validate(participant As cParticipant, pregnancy As cPregnancy)
         If participant.IsInfant = False AndAlso participant.IsChild = False Then
             errors = New ClientList(Of cErrorMessage)
             Dim errormsgService As IErrorMessageService = WorkItem.Services.Get(Of IErrorMessageService)()
             If participant.IsPregnant Then
-                If listpregnancy.PrepregnancyWtLB IsNot Nothing Then
-                    If ((listpregnancy.PrepregnancyWtLB >= PrePregnancyWeightMin) _
-                        AndAlso (listpregnancy.PrepregnancyWtLB <= PrePregnancyWeightMax)) = False Then
+                If pregnancy.PrepregnancyWtLB IsNot Nothing Then
+                    If ((pregnancy.PrepregnancyWtLB >= PrePregnancyWeightMin) _
+                        AndAlso (pregnancy.PrepregnancyWtLB <= PrePregnancyWeightMax)) = False Then
                         Dim _error As cErrorMessage = errormsgService.GetErrorMessage(10031)
                         _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Pre-Pregnancy Weight")
                         errors.Add(_error)
                     End If
                 End If
             End If
-            If listpregnancy.WeightGain IsNot Nothing Then
-                If ((listpregnancy.WeightGain >= WeightGainedMin) _
-                   AndAlso (listpregnancy.WeightGain <= WeightGainedMax)) = False Then
+            If pregnancy.WeightGain IsNot Nothing Then
+                If ((pregnancy.WeightGain >= WeightGainedMin) _
+                   AndAlso (pregnancy.WeightGain <= WeightGainedMax)) = False Then
                     Dim _error As cErrorMessage = errormsgService.GetErrorMessage(10032)
                     _error.PublicErrorDc = String.Format(_error.PublicErrorDc, "Weight Gained this Pregnancy")
                     errors.Add(_error)

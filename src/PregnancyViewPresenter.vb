@@ -66,7 +66,7 @@ Public Class PregnancyViewPresenter
     End Sub
 
     <EventSubscription("InfantResult", Thread:=ThreadOption.UserInterface)> _
-    Public Sub PouplateInfantList(ByVal sender As Object, ByVal e As EventArgs)
+    Public Sub PopulateInfantList(ByVal sender As Object, ByVal e As EventArgs)
         View.PopulateInfantBorn()
     End Sub
 
@@ -134,11 +134,7 @@ Public Class PregnancyViewPresenter
     ''' True whenever the infant list object exists, even if it holds no items.
     ''' </summary>
     Public Function InfantList() As Boolean
-        Dim infantexist As Boolean = False
-        If _service.InfantBornList IsNot Nothing Then
-            infantexist = True
-        End If
-        Return infantexist
+        Return _service.InfantBornList IsNot Nothing
     End Function
 
     Public ReadOnly Property PrePregnancyWeightMin() As Decimal
@@ -271,18 +267,16 @@ Public Class PregnancyViewPresenter
         Dim errormsgService As IErrorMessageService = WorkItem.Services.Get(Of IErrorMessageService)(True)
         Dim _errormessage As cErrorMessage = errormsgService.GetErrorMessage(10034)
         _errormessage.PublicErrorDc = String.Format(_errormessage.PublicErrorDc, "Pregnancy Date")
-        Dim _confirmation As Boolean = MessageBox.Show(_errormessage.PublicErrorDc, "Warning", _
-                                               MessageBoxButtons.OKCancel, MessageBoxIcon.Warning).Equals(DialogResult.OK)
-        Return _confirmation
+        Return MessageBox.Show(_errormessage.PublicErrorDc, "Warning", _
+                               MessageBoxButtons.OKCancel, MessageBoxIcon.Warning).Equals(DialogResult.OK)
     End Function
 
     Public Function GetConfirmationOnDateChange() As Boolean
         Dim errormsgService As IErrorMessageService = WorkItem.Services.Get(Of IErrorMessageService)(True)
         Dim _errormessage As cErrorMessage = errormsgService.GetErrorMessage(10049)
         _errormessage.PublicErrorDc = String.Format(_errormessage.PublicErrorDc, "Expected Delivery Date")
-        Dim _confirmation As Boolean = MessageBox.Show(_errormessage.PublicErrorDc, "Confirmation", _
-                                               MessageBoxButtons.YesNo, MessageBoxIcon.Question).Equals(DialogResult.Yes)
-        Return _confirmation
+        Return MessageBox.Show(_errormessage.PublicErrorDc, "Confirmation", _
+                               MessageBoxButtons.YesNo, MessageBoxIcon.Question).Equals(DialogResult.Yes)
     End Function
 
     ''' <summary>
@@ -530,13 +524,11 @@ Public Class PregnancyViewPresenter
 
     ''' <summary>
     ''' Resets the text that blocks Save and shows an empty list. The errors field keeps its last
-    ''' contents, because the list cleared here is a local one.
+    ''' contents, because the list shown here is a new one.
     ''' </summary>
     Public Sub ClearMessages()
         _strErrormsg = New Text.StringBuilder
-        Dim errors As ClientList(Of cErrorMessage) = New ClientList(Of cErrorMessage)
-        errors.Clear()
-        DisplayErrorMessages(errors)
+        DisplayErrorMessages(New ClientList(Of cErrorMessage))
     End Sub
 
     ''' <summary>
@@ -578,23 +570,23 @@ Public Class PregnancyViewPresenter
                                 AndAlso _participant.MostRecentParticipantStatus IsNot Nothing Then
                                 If _participant.IsPregnant OrElse _participant.IsNotBreastfeeding Then
                                     If _participant.MostRecentParticipantStatus.WICStatusCd.IsEqual("A") Then
-                                        Dim newdate1 As Date = Date.MinValue
+                                        Dim newEndDate As Date = Date.MinValue
                                         ' Every cycle except CALENDAR takes the ADD + 41 day path
                                         ' below.
                                         If FoodIssuanceCycle.IsEqual("CALENDAR") Then
-                                            newdate1 = GetMonthLastDay(currPregnancy.ActualDeliveryDt.Value.DateTime.AddDays(42))
+                                            newEndDate = GetMonthLastDay(currPregnancy.ActualDeliveryDt.Value.DateTime.AddDays(42))
                                         Else
                                             FoodIssuanceCycle.IsEqual("ROLLING")
-                                            newdate1 = currPregnancy.ActualDeliveryDt.Value.Date.AddDays(41)
+                                            newEndDate = currPregnancy.ActualDeliveryDt.Value.Date.AddDays(41)
                                         End If
                                         ' New end dates are applied only when they fall today or
                                         ' later. An end date already in the past leaves the
                                         ' certification as it was.
-                                        If DateTimeOffset.Compare(CType(newdate1.Date, DateTimeOffset), CType(Date.Today.Date, DateTimeOffset)) >= 0 Then
+                                        If DateTimeOffset.Compare(CType(newEndDate.Date, DateTimeOffset), CType(Date.Today.Date, DateTimeOffset)) >= 0 Then
                                             ' Midnight of the computed day plus 240 minutes is
                                             ' converted using the local offset. The stored end
                                             ' date therefore carries a 04:00 time.
-                                            Dim certificationDate As DateTimeOffset = CType((newdate1.AddMinutes(240)), DateTimeOffset)
+                                            Dim certificationDate As DateTimeOffset = CType((newEndDate.AddMinutes(240)), DateTimeOffset)
                                             _participant.LatestCertification.CertificationEndDt = certificationDate
                                             _participant.LatestCertification.CategoricalEligibilityEndDt = certificationDate
                                         End If
@@ -623,16 +615,16 @@ Public Class PregnancyViewPresenter
 
 
         If expecteddate.Equals(Date.MinValue) And Menstrualdate.Equals(Date.MinValue) = False Then
-            pregnancy.ExpectedDeliveryDt = CType(pregnancy.ComputeExpDelDate, DateTimeOffset?)
+            pregnancy.ExpectedDeliveryDt = pregnancy.ComputeExpDelDate
             pregnancy.ExpectedDeliveryDtDate = pregnancy.ExpectedDeliveryDt.GetDateOnly
         End If
         If Menstrualdate.Equals(Date.MinValue) And expecteddate.Equals(Date.MinValue) = False Then
-            pregnancy.LastMenstrualPeriod = CType(pregnancy.ComputeLastMenstDate, DateTimeOffset?)
+            pregnancy.LastMenstrualPeriod = pregnancy.ComputeLastMenstDate
         End If
     End Sub
 
     Public Sub ComputeLastMentDate(pregnancy As cPregnancy, expecteddate As Date?, Menstrualdate As Date?)
-        pregnancy.LastMenstrualPeriod = CType(pregnancy.ComputeLastMenstDate, DateTimeOffset?)
+        pregnancy.LastMenstrualPeriod = pregnancy.ComputeLastMenstDate
     End Sub
 
     ''' <summary>

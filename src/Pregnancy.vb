@@ -150,13 +150,13 @@ Partial Public Class Pregnancy
         Next
         ' If no pregnancy ID matches, _pregnancy is still the new, unattached cPregnancy
         ' created above, and the weight boxes are bound to it.
-        CheckdedchangedCheck(_pregnancy)
+        BindWeightBoxes(_pregnancy)
 
     End Sub
 
     Private Sub rdEnglish_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdEnglish.CheckedChanged
 
-        CheckdedchangedCheck(CurrentPregnancy)
+        BindWeightBoxes(CurrentPregnancy)
 
         If _enableValidate AndAlso Not Me.CurrentPregnancy Is Nothing AndAlso (CurrentPregnancy.isNew Or CurrentPregnancy.isChanged) Then
             ValidateItem()
@@ -165,7 +165,7 @@ Partial Public Class Pregnancy
 
     End Sub
 
-    Private Sub CheckdedchangedCheck(ByVal pregnancyRecord As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy)
+    Private Sub BindWeightBoxes(ByVal pregnancyRecord As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy)
         'this is to fix the weight gained problem in pregnancy panel, defect 5185
         If Not pregnancyRecord Is Nothing Then
             CalculatePrePregnancyBmi()
@@ -205,31 +205,31 @@ Partial Public Class Pregnancy
             txtWeightGained.DataBindings.Clear()
             txtPrePregnancyWeight.DataBindings.Clear()
 
-            Dim kgbinding As Binding
-            Dim kgbinding1 As Binding
+            Dim weightGainedBinding As Binding
+            Dim prePregnancyBinding As Binding
 
             If rdMetric.Checked Then
 
                 ' These bindings point at the pregnancy object itself, not at bsPregnancy, so
                 ' they do not follow navigation. This routine must run again whenever the
                 ' current record changes.
-                kgbinding = New WicBinding("Text", pregnancyRecord, "WeightGainedKg", True)
-                kgbinding1 = New WicBinding("Text", pregnancyRecord, "PrePregnancyKg", True)
+                weightGainedBinding = New WicBinding("Text", pregnancyRecord, "WeightGainedKg", True)
+                prePregnancyBinding = New WicBinding("Text", pregnancyRecord, "PrePregnancyKg", True)
                 lblWeighttype.Text = "kg"
                 lblWeightgainedthispreg.Text = "kg"
 
             Else
 
-                kgbinding = New WicBinding("Text", pregnancyRecord, "WeightGained", True)
-                kgbinding1 = New WicBinding("Text", pregnancyRecord, "PrePregnancy", True)
+                weightGainedBinding = New WicBinding("Text", pregnancyRecord, "WeightGained", True)
+                prePregnancyBinding = New WicBinding("Text", pregnancyRecord, "PrePregnancy", True)
                 lblWeighttype.Text = "lbs"
                 lblWeightgainedthispreg.Text = "lbs"
 
             End If
             'binding with respect to conversion
 
-            txtWeightGained.DataBindings.Add(kgbinding)
-            txtPrePregnancyWeight.DataBindings.Add(kgbinding1)
+            txtWeightGained.DataBindings.Add(weightGainedBinding)
+            txtPrePregnancyWeight.DataBindings.Add(prePregnancyBinding)
 
             ' Rebinding is done, so bsPregnancy_CurrentChanged only validates until a move
             ' resets this flag to True.
@@ -266,7 +266,7 @@ Partial Public Class Pregnancy
         Me.btnRemove.Enabled = Me.lstPopup.Items.Count > 0
         Me.baseNavigatorUserControl.NavigatorEditIsEnabled = False
 
-        CheckdedchangedCheck(CurrentPregnancy)
+        BindWeightBoxes(CurrentPregnancy)
 
         ' Navigation stays off until the record validates, so the user cannot leave an invalid
         ' edit.
@@ -476,7 +476,7 @@ Partial Public Class Pregnancy
                     _validate = True
                     e.NewObject = _presenter.CreatePregnancy(currentpart.ID)
                     Me.btnAdd.Enabled = Me.CurrentParticipant.IsBreastfeeding OrElse Me.CurrentParticipant.IsNotBreastfeeding
-                    CheckdedchangedCheck(e.NewObject)
+                    BindWeightBoxes(e.NewObject)
                 Else
                     addresult = True
 
@@ -485,14 +485,14 @@ Partial Public Class Pregnancy
             Else
                 _validate = True
                 e.NewObject = _presenter.CreatePregnancy(currentpart.ID)
-                CheckdedchangedCheck(e.NewObject)
+                BindWeightBoxes(e.NewObject)
 
             End If
         Else
             'else add without prompting.
             _validate = True
             e.NewObject = _presenter.CreatePregnancy(currentpart.ID)
-            CheckdedchangedCheck(e.NewObject)
+            BindWeightBoxes(e.NewObject)
 
         End If
 
@@ -609,7 +609,7 @@ Partial Public Class Pregnancy
             Me.bsInfantBorn.DataMember = "cInfantBornList"
             Me.bsInfantBorn.DataSource = Me.bsPregnancy
         End If
-        CheckdedchangedCheck(CurrentPregnancy)
+        BindWeightBoxes(CurrentPregnancy)
         _presenter.CalculateWeeksGestation(CurrentPregnancy)
         RefreshUIGestationValues()
         ' Validation stays off after navigation until Edit or Add turns it on again.
@@ -632,13 +632,13 @@ Partial Public Class Pregnancy
         Dim _moddateString As String = String.Empty
 
         Do While count <= Me.bsPregnancy.Count - 1
-            Dim _temp As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy = DirectCast(Me.bsPregnancy.Item(count), TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy)
+            Dim _pregnancy As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy = DirectCast(Me.bsPregnancy.Item(count), TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy)
             ' The newest ModifyDt wins, and on ties the first record is kept. With no records,
             ' both labels are blanked.
-            If _temp.ModifyDt > _moddate Then
-                _moddate = _temp.ModifyDt
-                _moduser = _temp.ModifiedUserName
-                _moddateString = _temp.ModifiedDate
+            If _pregnancy.ModifyDt > _moddate Then
+                _moddate = _pregnancy.ModifyDt
+                _moduser = _pregnancy.ModifiedUserName
+                _moddateString = _pregnancy.ModifiedDate
             End If
             count += 1
         Loop
@@ -677,7 +677,7 @@ Partial Public Class Pregnancy
             If _bCheckChanged Then
 
                 ValidateItem()
-                CheckdedchangedCheck(CurrentPregnancy)
+                BindWeightBoxes(CurrentPregnancy)
                 Me.btnAdd.Enabled = False
                 Me.btnRemove.Enabled = False
             Else
@@ -705,7 +705,7 @@ Partial Public Class Pregnancy
     End Sub
 
     Public Sub PopulateInfantBorn() Implements IPregnancyView.PopulateInfantBorn
-        Dim _temp As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cInfantBorn
+        Dim _infantBorn As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cInfantBorn
 
         'add implementation.. then use the business layer to add or remove new infants
         If (Not _presenter.InfantBornList Is Nothing) Then
@@ -714,8 +714,8 @@ Partial Public Class Pregnancy
 
             ' Every returned infant is added to the list, but only the first infant drives the
             ' delivery dates below, because the loop body always ends with Exit For.
-            For Each _temp In _presenter.InfantBornList
-                Me.bsInfantBorn.List.Add(_temp)
+            For Each _infantBorn In _presenter.InfantBornList
+                Me.bsInfantBorn.List.Add(_infantBorn)
             Next
 
             For Each _infant As cInfantBorn In _presenter.InfantBornList
@@ -769,7 +769,7 @@ Partial Public Class Pregnancy
                     ' mother's ID.
                     If _infantbornListed.InfantFullName.Equals(_theBaby.FullNameFirstNameFirst) Then
                         'set the momid
-                        _theBaby.MomPart_ID = CType(Me.CurrentParticipant.ID, System.Guid?)
+                        _theBaby.MomPart_ID = Me.CurrentParticipant.ID
                     End If
                 Next
             Next
@@ -816,11 +816,9 @@ Partial Public Class Pregnancy
         ' Validation only updates navigation and the header while _validate is on, and the BMI
         ' is recalculated on the same condition.
         If Not Me.CurrentPregnancy Is Nothing AndAlso _validate Then
-            Dim _enable As Boolean = _presenter.Validate(DirectCast(Me.bsParticipant.Current, TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipant), _
+            Me.baseNavigatorUserControl.EnableNavigation = _presenter.Validate(DirectCast(Me.bsParticipant.Current, TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipant), _
                                                          CurrentPregnancy, _
                                                          Me.rdMetric.Checked)
-
-            Me.baseNavigatorUserControl.EnableNavigation = _enable
 
             UpdateParticipantHeaderData()
 
@@ -848,7 +846,7 @@ Partial Public Class Pregnancy
         Dim _enable As Boolean = True
 
         ' With no record, or validation off, the data counts as valid.
-        If Not DirectCast(Me.bsPregnancy.Current, TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy) Is Nothing AndAlso _validate Then
+        If Not Me.bsPregnancy.Current Is Nothing AndAlso _validate Then
 
             _enable = _presenter.Validate(DirectCast(Me.bsParticipant.Current, TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipant), _
                                  CurrentPregnancy, Me.rdMetric.Checked)
@@ -870,7 +868,7 @@ Partial Public Class Pregnancy
             RefreshUIGestationValues()
 
             UpdateParticipantHeaderData()
-            CheckdedchangedCheck(CurrentPregnancy)
+            BindWeightBoxes(CurrentPregnancy)
         Else
             Me._currentItem = Nothing
             SetSecurity()
@@ -1002,12 +1000,12 @@ Partial Public Class Pregnancy
 
             ' The window ends at the next pregnancy's last menstrual period or EffectiveDt.
             ' With no next pregnancy, _LMPEnd stays Date.MinValue.
-            Dim _nextLMP As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy = Me.CurrentParticipant.GetFirstPregancyUsingLMP(_LMPBegin, False)
-            If Not _nextLMP Is Nothing Then
-                If Not _nextLMP.LastMenstrualPeriod Is Nothing AndAlso Not _nextLMP.LastMenstrualPeriod.Value.Equals(System.DateTime.MinValue) Then
-                    _LMPEnd = _nextLMP.LastMenstrualPeriod.Value.DateTime
+            Dim _nextPregnancy As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy = Me.CurrentParticipant.GetFirstPregancyUsingLMP(_LMPBegin, False)
+            If Not _nextPregnancy Is Nothing Then
+                If Not _nextPregnancy.LastMenstrualPeriod Is Nothing AndAlso Not _nextPregnancy.LastMenstrualPeriod.Value.Equals(System.DateTime.MinValue) Then
+                    _LMPEnd = _nextPregnancy.LastMenstrualPeriod.Value.DateTime
                 Else
-                    _LMPEnd = _nextLMP.EffectiveDt.Date
+                    _LMPEnd = _nextPregnancy.EffectiveDt.Date
                 End If
 
             End If
@@ -1060,12 +1058,12 @@ Partial Public Class Pregnancy
             If Not ChkMultifetalGestation.Checked Then
                 If CurrentParticipant.IsBreastfeeding OrElse CurrentParticipant.IsNotBreastfeeding Then
                     For Each _interviewPPBF As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cInterviewPPBF In _breastfeedingInterview
-                        For Each _interviewpreg As cPPBFInterviewRisk In _interviewPPBF.cPPBFInterviewRiskList
-                            If _interviewpreg.PRC_ID.Equals(_riskPPBFId) Then
+                        For Each _interviewRisk As cPPBFInterviewRisk In _interviewPPBF.cPPBFInterviewRiskList
+                            If _interviewRisk.PRC_ID.Equals(_riskPPBFId) Then
                                 ' The risk goes to the deleted list before it leaves the live
                                 ' list, so the interview keeps a record of the removal.
-                                _interviewPPBF.cPPBFInterviewRiskDeletedList.Add(_interviewpreg)
-                                _interviewPPBF.cPPBFInterviewRiskList.Remove(_interviewpreg)
+                                _interviewPPBF.cPPBFInterviewRiskDeletedList.Add(_interviewRisk)
+                                _interviewPPBF.cPPBFInterviewRiskList.Remove(_interviewRisk)
 
                                 ' Exit For follows the Remove right away, so enumeration stops
                                 ' before it goes on over the list it just changed.
@@ -1077,10 +1075,10 @@ Partial Public Class Pregnancy
                     Next
                 ElseIf CurrentParticipant.IsPregnant Then
                     For Each _interviewPregnant As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cInterviewPregnant In _pregnantInterview
-                        For Each _interviewpreg As cPregnantInterviewRisk In _interviewPregnant.cPregnantInterviewRiskList
-                            If _interviewpreg.PRC_ID.Equals(_riskPPBFId) Then
-                                _interviewPregnant.cPregnantInterviewRiskDeletedList.Add(_interviewpreg)
-                                _interviewPregnant.cPregnantInterviewRiskList.Remove(_interviewpreg)
+                        For Each _interviewRisk As cPregnantInterviewRisk In _interviewPregnant.cPregnantInterviewRiskList
+                            If _interviewRisk.PRC_ID.Equals(_riskPPBFId) Then
+                                _interviewPregnant.cPregnantInterviewRiskDeletedList.Add(_interviewRisk)
+                                _interviewPregnant.cPregnantInterviewRiskList.Remove(_interviewRisk)
 
                                 Exit For
 
@@ -1088,10 +1086,10 @@ Partial Public Class Pregnancy
                         Next
                     Next
                     For Each _interviewPregnant As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cInterviewPregnant In _pregnantInterview
-                        For Each _interviewpreg_del As cPregnantInterviewRisk In _interviewPregnant.cPregnantInterviewRiskDeletedList
-                            If _interviewpreg_del.PRC_ID.Equals(_riskPPBFId) Then
-                                _interviewPregnant.cPregnantInterviewRiskList.Remove(_interviewpreg_del)
-                                _interviewPregnant.cPregnantInterviewRiskList.Remove(_interviewpreg_del)
+                        For Each _deletedRisk As cPregnantInterviewRisk In _interviewPregnant.cPregnantInterviewRiskDeletedList
+                            If _deletedRisk.PRC_ID.Equals(_riskPPBFId) Then
+                                _interviewPregnant.cPregnantInterviewRiskList.Remove(_deletedRisk)
+                                _interviewPregnant.cPregnantInterviewRiskList.Remove(_deletedRisk)
 
                             End If
                         Next
@@ -1123,7 +1121,7 @@ Partial Public Class Pregnancy
     Private Sub chkPregnancyTermination_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkPregnancyTermination.CheckedChanged
         If Not Me.CurrentPregnancy Is Nothing Then
 
-            CheckdedchangedCheck(CurrentPregnancy)
+            BindWeightBoxes(CurrentPregnancy)
 
             ' A termination with no live birth leaves no live infants to count, so the count
             ' is emptied, locked and not required.
@@ -1169,7 +1167,7 @@ Partial Public Class Pregnancy
                 ' recomputed last menstrual period. ResetCurrentItem then refreshes every
                 ' bound control.
                 Me.CurrentPregnancy.ExpectedDeliveryDtDate = Me.CurrentPregnancy.ExpectedDeliveryDt.Value.Date
-                Me.CurrentPregnancy.LastMenstrualPeriod = CType(Me.CurrentPregnancy.ComputeLastMenstDate, DateTimeOffset)
+                Me.CurrentPregnancy.LastMenstrualPeriod = Me.CurrentPregnancy.ComputeLastMenstDate
             End If
         End If
 

@@ -9,16 +9,13 @@ Imports Microsoft.Practices.CompositeUI.SmartParts
 Imports TALMEBEX.ClinicServicesDataModule
 
 
-'MVP Framework WorkFlow change 
-'  1) Declare smartpart attribute to indicate smartpart is being used
+' Declare smartpart attribute to indicate smartpart is being used
 <SmartPart()> _
 Partial Public Class Pregnancy
     Inherits BaseClass_ParticipantHeader_HIE_Navigator_Form
     Implements IPregnancyView
 
-    'Now implement the presenter in the view
-
-    ' 2) Change the presenter to point towards this view interface
+    ' The presenter of this view interface
     Dim _presenter As PregnancyViewPresenter = Nothing
 
     Private metricchanged As Boolean = False
@@ -38,13 +35,13 @@ Partial Public Class Pregnancy
     Private Const MINUS_NORMAL_DAYS_GEST As Integer = -280
 
 
-    ' 3) call create new attribute to create instance of MyBase class
+    ' Call create new attribute to create an instance of the presenter
     <CreateNew()> _
     Public WriteOnly Property Presenter() As PregnancyViewPresenter
         Set(ByVal value As PregnancyViewPresenter)
             _presenter = value
             ' The presenter gets this form as its view, so its calls reach this instance.
-            DirectCast(_presenter, TALMEBEX.Infrastructure.Interface.Presenter(Of IPregnancyView)).View = Me
+            _presenter.View = Me
         End Set
     End Property
 
@@ -59,7 +56,7 @@ Partial Public Class Pregnancy
         Me.TopLevel = False
     End Sub
 
-    ' 4) override OnLoad and call OnViewReady method
+    ' Override OnLoad and call OnViewReady method
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
 
         MyBase.OnLoad(e)

@@ -3,9 +3,9 @@ Imports Xunit
 Imports TALMEBEX.Infrastructure.Control
 
 ''' <summary>
-''' One test a job of the Pregnancy panel, driven through the shell as a user drives it.
+''' The Pregnancy panel's tasks, driven through the shell as a user drives them.
 ''' </summary>
-Public Class JobTests
+Public Class PanelTests
 
     <Fact>
     Public Sub OpenPanel_ShowsHeaderRecordsAndFieldsReadOnlyInPounds()
